@@ -40,4 +40,14 @@ Namespace My
             End Get
         End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+
+        Friend ReadOnly Property Settings() As Global.cynevel.My.MySettings
+            Get
+                Return Global.cynevel.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
