@@ -79,13 +79,18 @@ Public Class Form1
                     e.Handled = True
                 Case Keys.PageUp
                     ' After a row is fully shown _readRow already points past it, so minus 2 lands
-                    ' on the row before the one shown. Blank rows are then stepped over backwards,
+                    ' on the row before the one shown; while chunks of the row are still queued it
+                    ' points at that row, so minus 1. Blank rows are then stepped over backwards,
                     ' stopping at row 1.
-                    If _readRow - 2 >= 1 Then
+                    Dim iBack As Integer = 2
+                    If _leftStringAL.Count <> 0 Then
+                        iBack = 1
+                    End If
+                    If _readRow - iBack >= 1 Then
                         ' Stopping and restarting the timer restarts its countdown, so the new row
                         ' gets a full interval.
                         tmr.Enabled = False
-                        _readRow = _readRow - 2
+                        _readRow = _readRow - iBack
                         '退到头了
                         While _xsString(_readRow - 1).Trim = ""
                             If _readRow - 1 >= 1 Then
@@ -444,16 +449,20 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Drops the first lenth chars, then every &lt; and &gt;, then trims. Example:
-    ''' "&lt;lastMark&gt;&lt;abc&gt;" with lenth 10 gives "abc". A line no longer than the prefix
-    ''' gives "".
+    ''' Drops the first lenth chars, then the &lt; and &gt; around the value, then trims, so a mark
+    ''' may hold &lt; or &gt;. Example: "&lt;lastMark&gt;&lt;abc&gt;" with lenth 10 gives "abc". A
+    ''' line no longer than the prefix gives "".
     ''' </summary>
     Private Function GetIniString(ByVal inString As String, ByVal lenth As Integer) As String
         Dim sInString As String = ""
         If inString.Length - lenth > 0 Then
-            sInString = Microsoft.VisualBasic.Right(inString, inString.Length - lenth)
-            sInString = sInString.Replace("<", "")
-            sInString = sInString.Replace(">", "")
+            sInString = Microsoft.VisualBasic.Right(inString, inString.Length - lenth).Trim
+            If sInString.StartsWith("<") Then
+                sInString = sInString.Substring(1)
+            End If
+            If sInString.EndsWith(">") Then
+                sInString = sInString.Substring(0, sInString.Length - 1)
+            End If
             sInString = sInString.Trim
         End If
         Return sInString

@@ -105,7 +105,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub Paging_keys_move_between_rows()
-        Start({"第一行", "", "第三行", "第四行", "第五行"})
+        Start({"第一行", "", "第三行", LongRow, "第五行"})
         Tick()
         Press(Keys.PageDown)
         Tick()
@@ -119,6 +119,14 @@ Public Class Form1Tests
         Press(Keys.Home)
         Tick()
         Assert.Equal("第一行", Shown())
+        ' Part of the long row is still queued, so PageUp goes back one row from it.
+        Press(Keys.PageDown)
+        Tick()
+        Tick()
+        Assert.Equal("甲乙丙丁戊己庚辛壬癸子丑寅卯", Shown())
+        Press(Keys.PageUp)
+        Tick()
+        Assert.Equal("第三行", Shown())
     End Sub
 
     <Fact>
