@@ -69,12 +69,7 @@ Public Class Form1
                         If _myGB2312 Is Nothing Then
                             _myGB2312 = New GB2PY
                         End If
-                        Dim sTemText As String = ""
-                        Dim sTemPy As String = ""
-
-                        sTemText = rtxt文本.Text.Trim
-                        sTemPy = _myGB2312.getAllPY(sTemText)
-                        rtxt文本.Text = sTemPy
+                        rtxt文本.Text = _myGB2312.getAllPY(rtxt文本.Text.Trim)
                     End If
                     e.Handled = True
                 Case Keys.PageUp
