@@ -408,35 +408,35 @@ Public Class Form1
             Try
                 ' The ini is rewritten whole, in the same gb2312 encoding and <key><value> form
                 ' that Load reads.
-                Dim sr As StreamWriter = New StreamWriter(_iniFilePath, False, System.Text.Encoding.GetEncoding("gb2312"))
+                Dim sw As StreamWriter = New StreamWriter(_iniFilePath, False, System.Text.Encoding.GetEncoding("gb2312"))
                 '上一次的标签页
                 Dim sMarkPage As String = ""
                 '小说文件
                 If _xsFilePath <> "" Then
                     sMarkPage = "<xsPath>" & "<" & _xsFilePath & ">"
-                    sr.WriteLine(sMarkPage)
+                    sw.WriteLine(sMarkPage)
                 End If
                 If _isdone = "true" Then
                     ' A finished book is saved with an empty mark.
                     sMarkPage = "<lastMark>" & "<" & "" & ">"
-                    sr.WriteLine(sMarkPage)
+                    sw.WriteLine(sMarkPage)
                     sMarkPage = "<isdone>" & "<" & _isdone & ">"
-                    sr.WriteLine(sMarkPage)
+                    sw.WriteLine(sMarkPage)
                 Else
                     ' With no new mark the old one is kept, so a session that showed nothing
                     ' leaves the position unchanged.
                     If _newMark <> "" Then
                         sMarkPage = "<lastMark>" & "<" & _newMark & ">"
-                        sr.WriteLine(sMarkPage)
+                        sw.WriteLine(sMarkPage)
                     Else
                         sMarkPage = "<lastMark>" & "<" & _lastMark & ">"
-                        sr.WriteLine(sMarkPage)
+                        sw.WriteLine(sMarkPage)
                     End If
                     sMarkPage = "<isdone>" & "<" & "false" & ">"
-                    sr.WriteLine(sMarkPage)
+                    sw.WriteLine(sMarkPage)
                 End If
 
-                sr.Close()
+                sw.Close()
             Catch exp As Exception
                 MsgBox(exp.Message)
             End Try
