@@ -418,7 +418,7 @@ Public Class Form1
                 End If
                 If _isdone = "true" Then
                     ' A finished book is saved with an empty mark.
-                    sMarkPage = "<lastMark>" & "<" & "" & ">"
+                    sMarkPage = "<lastMark>" & "<" & ">"
                     sw.WriteLine(sMarkPage)
                     sMarkPage = "<isdone>" & "<" & _isdone & ">"
                     sw.WriteLine(sMarkPage)
